@@ -14,13 +14,47 @@ Public Class AppTests
         Return CType(Window.Current.Content, Frame).Content
     End Function
 
+    Private Shared Function Clock(page As Page) As CascadingTextBlock
+        Return page.FindName("CascadingTextBlock1")
+    End Function
+
+    Private Shared Function Colour(page As Page) As Drawing.Color
+        Return CType(Clock(page).Foreground, SolidColorBrush).Color
+    End Function
+
     <Fact>
     Public Sub LaunchShowsAndSpeaksTheTimeInWhite()
         Dim before = DateTime.Now.AddSeconds(-1)
-        Dim clock As CascadingTextBlock = Launch("nothingNamedThis").FindName("CascadingTextBlock1")
-        Assert.InRange(DateTime.Parse(clock.Text), before, DateTime.Now)
-        Assert.Equal(Colors.White, CType(clock.Foreground, SolidColorBrush).Color)
+        Dim page = Launch("nothingNamedThis")
+        Assert.InRange(DateTime.Parse(Clock(page).Text), before, DateTime.Now)
+        Assert.Equal(Colors.White, Colour(page))
         Dim played = Regex.Match(output.ToString(), "MediaElement1 Play audio/wav (\d+) bytes")
         Assert.True(played.Success AndAlso CLng(played.Groups(1).Value) > 0)
+    End Sub
+
+    <Fact>
+    Public Sub GoldPaintsAndSavesYellow()
+        Assert.Equal(Colors.Yellow, Colour(Launch("goldRadioButton", "saveButton")))
+        Dim saved = XElement.Load(Environment.GetEnvironmentVariable("HOME") & "/Pictures/XML/myColor.xml")
+        Assert.Equal("Yellow", saved.Element("Color").Value)
+        Assert.Contains("MessageDialog 設定を保存しました。", output.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub NextLaunchRestoresTheSavedColourOrWhiteWhereNoneWasChosen()
+        Launch("pinkRadioButton", "saveButton")
+        Assert.Equal(Colors.Pink, Colour(Launch("saveButton")))
+        Assert.Equal(Colors.White, Colour(Launch()))
+    End Sub
+
+    <Fact>
+    Public Sub HiddenSettingCollapsesTheClock()
+        Dim setting = AppContext.BaseDirectory & "Xml/Color.xml", bundled = File.ReadAllText(setting)
+        File.WriteAllText(setting, bundled.Replace("Visible", "Hidden"))
+        Try
+            Assert.Equal(Visibility.Collapsed, Clock(Launch()).Visibility)
+        Finally
+            File.WriteAllText(setting, bundled)
+        End Try
     End Sub
 End Class
