@@ -57,4 +57,32 @@ Public Class AppTests
             File.WriteAllText(setting, bundled)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TickShowsOneOfTheFourImagesAndTheTimeAgain()
+        Dim page = Launch(), launched = Clock(page).Text
+        Thread.Sleep(6000)
+        Dim shown = CType(page.FindName("taltetixImage"), Image).Source.ToString()
+        Assert.Matches("^ms-appx:///Image/taltetix[1-4]\.png$", shown)
+        Assert.True(File.Exists(AppContext.BaseDirectory & shown.Substring(11)))
+        Assert.NotEqual(launched, Clock(page).Text)
+    End Sub
+
+    <Fact>
+    Public Sub CountdownEndShowsTheImageAndCollapsesTheCountdown()
+        Dim page = Launch(), image As Image = page.FindName("taltetixImage")
+        image.Visibility = Visibility.Collapsed
+        Thread.Sleep(6000)
+        Assert.Equal(Visibility.Collapsed, CType(page.FindName("CountdownControl1"), CountdownControl).Visibility)
+        Assert.Equal(Visibility.Visible, image.Visibility)
+    End Sub
+
+    <Fact>
+    Public Sub LeavingThePageStopsTheTicks()
+        Dim page = Launch(), launched = Clock(page).Text
+        CType(Window.Current.Content, Frame).Navigate(GetType(Page), Nothing)
+        Thread.Sleep(6000)
+        Assert.Null(CType(page.FindName("taltetixImage"), Image).Source)
+        Assert.Equal(launched, Clock(page).Text)
+    End Sub
 End Class
