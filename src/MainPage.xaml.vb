@@ -111,7 +111,10 @@ Public NotInheritable Class MainPage
 
         Dim xmlFile = Await StorageFile.GetFileFromApplicationUriAsync(New Uri("ms-appx:///Xml/Color.xml"))
 
-        Dim xml = XDocument.Load(New StreamReader(Await xmlFile.OpenStreamForReadAsync()))
+        Dim xml As XDocument
+        Using reader As New StreamReader(Await xmlFile.OpenStreamForReadAsync())
+            xml = XDocument.Load(reader)
+        End Using
 
         Dim myValues = (From setting In xml.Descendants("Settings") Select info = setting.Descendants("Visibility").Value).ToList()
 
@@ -247,6 +250,7 @@ Public NotInheritable Class MainPage
 
         Dim speech As New SpeechSynthesis.SpeechSynthesizer()
         Dim stream As SpeechSynthesis.SpeechSynthesisStream = Await speech.SynthesizeTextToStreamAsync(Me.readingText)
+        speech.Dispose()
         myMedia.SetSource(stream, stream.ContentType)
         myMedia.Play()
 

@@ -11,6 +11,7 @@ Namespace Windows.Media.SpeechSynthesis
     End Class
 
     Public Class SpeechSynthesizer
+        Implements IDisposable
         Public Function SynthesizeTextToStreamAsync(text As String) As Task(Of SpeechSynthesisStream)
             Dim espeak = Process.Start(New ProcessStartInfo("espeak-ng", {"-v", "ja", "--stdout", text}) With {.RedirectStandardOutput = True})
             Dim wav As New MemoryStream()
@@ -19,5 +20,8 @@ Namespace Windows.Media.SpeechSynthesis
             wav.Position = 0
             Return Task.FromResult(New SpeechSynthesisStream(wav))
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 End Namespace
