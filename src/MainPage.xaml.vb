@@ -82,7 +82,7 @@ Public NotInheritable Class MainPage
 
     End Sub
 
-    Private Async Sub test_tick(sender As Object, e As Object)
+    Private Async Sub myTimer_Tick(sender As Object, e As Object)
         Rnd = New Random()
         ' Next(4) returns 0 to 3, one value per case, so every tick sets an image.
         Select Case Rnd.Next(4)
@@ -194,7 +194,7 @@ Public NotInheritable Class MainPage
         End If
 
         myTimer.Interval = New TimeSpan(0, 0, 5)
-        AddHandler myTimer.Tick, AddressOf test_tick
+        AddHandler myTimer.Tick, AddressOf myTimer_Tick
         myTimer.Start()
 
         CascadingTextBlock1.Text = DateTime.Now.ToString()
