@@ -208,13 +208,11 @@ Public NotInheritable Class MainPage
     Private Async Sub saveButton_Click(sender As Object, e As RoutedEventArgs) Handles saveButton.Click
         '	色、フォントを保存する
 
-        Dim myL = New XElement("ColorInfo")
+        Dim currentSetting = New XElement("ColorInfo")
 
-        myL.Add(New XElement("Color", myColorInfo))
+        currentSetting.Add(New XElement("Color", myColorInfo))
 
-        myL.Add(New XElement("Font", myFont))
-
-        Dim currentSetting As XElement = myL
+        currentSetting.Add(New XElement("Font", myFont))
 
         '	この処理の必要性わからず
         Dim myFile As XElement = XElement.Parse(currentSetting.ToString())
@@ -246,13 +244,11 @@ Public NotInheritable Class MainPage
     ''' Speaks readingText as it stands, so callers must set it first.
     ''' </summary>
     Private Async Function taltetixVoice() As Task
-        Dim myMedia As MediaElement = MediaElement1
-
         Dim speech As New SpeechSynthesis.SpeechSynthesizer()
         Dim stream As SpeechSynthesis.SpeechSynthesisStream = Await speech.SynthesizeTextToStreamAsync(Me.readingText)
         speech.Dispose()
-        myMedia.SetSource(stream, stream.ContentType)
-        myMedia.Play()
+        MediaElement1.SetSource(stream, stream.ContentType)
+        MediaElement1.Play()
 
     End Function
 
